@@ -87,12 +87,12 @@ Public Class Form1
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Clipboard.SetText(TextBox2.Text)
+        If TextBox2.Text = "" Then Clipboard.Clear() Else Clipboard.SetText(TextBox2.Text)
         Me.Close()
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Clipboard.SetText(TextBox3.Text)
+        If TextBox3.Text = "" Then Clipboard.Clear() Else Clipboard.SetText(TextBox3.Text)
         Me.Close()
     End Sub
 

@@ -42,15 +42,18 @@ Public Class Form1Tests
     End Sub
 
     <Theory>
-    <InlineData("Button1", Encrypted)>
-    <InlineData("Button2", Hashed)>
-    Public Sub ButtonCopiesItsFieldAndCloses(button As String, expected As String)
-        Dim form As New Form1()
-        form.Show()
-        form.Controls("TextBox1").Text = "geheim"
-        DirectCast(form.Controls(button), Button).PerformClick()
-        Assert.Equal(expected, Clipboard.GetText())
-        Assert.True(form.IsDisposed)
+    <InlineData("Button1", "geheim", Encrypted)>
+    <InlineData("Button2", "geheim", Hashed)>
+    <InlineData("Button1", "", "")>
+    <InlineData("Button2", "", "")>
+    Public Sub ButtonCopiesItsFieldAndCloses(button As String, typed As String, expected As String)
+        Using form As New Form1()
+            form.Show()
+            form.Controls("TextBox1").Text = typed
+            DirectCast(form.Controls(button), Button).PerformClick()
+            Assert.Equal(expected, Clipboard.GetText())
+            Assert.True(form.IsDisposed)
+        End Using
     End Sub
 
     <Fact>
