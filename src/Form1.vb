@@ -50,8 +50,7 @@ Public Class Form1
             Dim cs As New CryptoStream(ms, des.CreateDecryptor(byKey, IV), CryptoStreamMode.Write)
             cs.Write(inputByteArray, 0, inputByteArray.Length)
             cs.FlushFinalBlock()
-            Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-            Return encoding.GetString(ms.ToArray())
+            Return Encoding.UTF8.GetString(ms.ToArray())
         Catch ex As Exception
             Return ""
         End Try
