@@ -63,8 +63,6 @@ Public Class Form1
         Dim hashValue As Byte() = Nothing
 
         Try
-            buffer = Nothing
-            hashValue = Nothing
             buffer = Encoding.Unicode.GetBytes(password)
             sha256Hasher = New SHA256Managed()
             sha256Hasher.Initialize()
